@@ -1,6 +1,7 @@
 Imports SolreTro.D2XX_Unit_NET
 
 Public Class SQXbox
+    Implements HardwareCommLibrary.intCodingBoxDll
     Private handle As Integer
     Property I2CAddress() As UShort
         Get
@@ -207,6 +208,13 @@ Public Class SQXbox
         End Get
 
     End Property
+    ReadOnly Property Post23Board As Boolean
+        Get
+            ' A board built after 2023 has its year in the same ID text, e.g. "SQX QSFP-DD Board 2024".
+            Dim year As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(TuningLogic.HexToASCII(rdI2C(&H57, 0, 23)), "\d{4}")
+            Return year.Success AndAlso CInt(year.Value) > 2023
+        End Get
+    End Property
 
     ''' <summary>
     ''' Busy-waits while pumping Windows messages so the UI stays responsive. The new address is
@@ -220,6 +228,16 @@ Public Class SQXbox
             Application.DoEvents()
         Loop Until timeRemaining.TotalSeconds <= 0
         If newI2cAddress <> Nothing Then I2CAddress = newI2cAddress
+    End Sub
+
+    ''' <summary>
+    ''' The same wait as waitFor, ended early as soon as exitClause returns True.
+    ''' </summary>
+    Public Sub waitForWithExitClause(msToDelay As Integer, exitClause As Func(Of Boolean))
+        Dim timeToRunUntil As DateTime = DateTime.Now.AddSeconds(msToDelay / 1000)
+        Do
+            Application.DoEvents()
+        Loop Until DateTime.Now >= timeToRunUntil OrElse exitClause()
     End Sub
 
 End Class
