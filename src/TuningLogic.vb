@@ -95,7 +95,7 @@ Public Class TuningLogic
         codingBox.waitFor(1000)
         ' Stays False until thresholds are shown near the end of GenerateGrid.
         gridLoaded = False
-        Dim stepSize As Double = 0.05
+        Dim stepSize As Decimal = 0.05D
         Dim resultGrid As String
         Dim currentChannel As Object
         If Not codingBox.SFPNotInserted Then
@@ -144,7 +144,6 @@ Public Class TuningLogic
             newDictionary.Add("frequency", FormatFrequency(currentFrequency.ToString))
             channelList.Add(currentRowIndex, newDictionary)
 
-            ' Adding the Double step converts the sum back to Decimal on assignment.
             currentFrequency += stepSize
             currentWavelength = Round(((lightVelocity / currentFrequency) / 1000), 2)
             currentRowIndex += 1
