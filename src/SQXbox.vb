@@ -146,11 +146,11 @@ Public Class SQXbox
 
     ''' <summary>
     ''' Does not send an offset, so it reads from whatever address and register pointer the previous
-    ''' calls left.
+    ''' calls left. A device that does not answer reads as &HFF, as the idle bus does.
     ''' </summary>
     Public Function rdSingleByte() As Byte
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _ft442Size)
+        If FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _ft442Size) <> 0 Then _ByteData = &HFF
         Return _ByteData
     End Function
 

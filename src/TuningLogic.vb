@@ -224,7 +224,7 @@ Public Class TuningLogic
         Dim currentTimer As Integer = 20000
         ' Waits out the rest of a 20 second window that starts before the frequency reads, ending
         ' early once ModuleRemoved returns True.
-        currentTimer = currentTimer - ((currentEndTime - currentStartTime).Seconds * 1000)
+        currentTimer = currentTimer - ((currentEndTime - currentStartTime).TotalSeconds * 1000)
         codingBox.waitForWithExitClause(currentTimer, Function() ModuleRemoved(exitBox))
         MainForm.btnChangeChannel.Enabled = True
         MainForm.btnChangeChannel.Text = "Tune"

@@ -66,6 +66,8 @@ Public Class SQXboxTests
     Sub RawI2CReadsHexTextAndReportsADeviceThatDoesNotAnswer()
         Dim box As SQXbox = Board.Connect(SqxBoard, Sfp, "51 0 60 0A 1E")
         Assert.Equal("0A1E", box.rdI2C(&H51, &H60, 2))
+        ' Not the byte that the last read left.
+        Assert.Equal("FFFF", box.rdI2C(&H52, 0, 2))
         Assert.NotEqual(0, box.wrI2C(&H52, 0, {&H1}))
     End Sub
 End Class
