@@ -27,15 +27,15 @@ Public Class MainForm
             tuning.gridLoaded = False
         ElseIf Not tuning.gridLoaded Then
             tuning.GenerateGrid(startFrequency, endFrequency, codingBox, channelList, laserOn)
-            ' Closed during the grid's waits, which pump messages: Application.Run does not return then
-            ' under Mono, so the program ends here.
-            If IsDisposed Then End
         End If
         ShowReading(lblTemperature, tuning.GetTemperatureValue(codingBox), tuning.tempThresholdValues)
         ShowReading(lblVoltage, tuning.GetVoltageValue(codingBox), tuning.voltageThresholdValues)
         ShowReading(lblBiasCurrent, tuning.GetCurrentValue(codingBox), tuning.currentThresholdValues)
         ShowReading(lblTxPower, tuning.GetTXValue(codingBox), tuning.txThresholdValues)
         ShowReading(lblRxPower, tuning.GetRXValue(codingBox), tuning.rxThresholdValues)
+        ' Closed during the grid's or the readings' waits, which pump messages: Application.Run does
+        ' not return then under Mono, so the program ends here.
+        If IsDisposed Then End
         tmrPoll.Start()
     End Sub
 
