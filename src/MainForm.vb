@@ -52,8 +52,9 @@ Public Class MainForm
     Private Sub btnChangeChannel_Click(sender As Object, e As EventArgs) Handles btnChangeChannel.Click
         If lstvWavelengths.SelectedItems.Count = 0 Then Return
         ' The places GenerateGrid reads the channel from; the row index is the channel number.
-        Dim location As Byte = If(codingBox.SFPNotInserted, &H50, &H51)
-        Dim channelLocation As Byte = If(codingBox.SFPNotInserted, &H70, &H90)
+        Dim sfpNotInserted As Boolean = codingBox.SFPNotInserted
+        Dim location As Byte = If(sfpNotInserted, &H50, &H51)
+        Dim channelLocation As Byte = If(sfpNotInserted, &H70, &H90)
         tuning.WriteChannel(location, channelLocation, CInt(lstvWavelengths.SelectedItems(0).Text), codingBox)
         Dim channel As Integer = tuning.ReadChannel(location, channelLocation, codingBox)
         lblCurrentWavelength.Text = channelList(channel)("wavelength")
