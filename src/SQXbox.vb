@@ -36,7 +36,7 @@ Public Class SQXbox
         End Set
     End Property
 
-    Private _ft442Size As UShort
+    Private _sizeTransferred As UShort
 
     Property I2CRate As UShort
         Get
@@ -124,7 +124,7 @@ Public Class SQXbox
         _ByteArray = New Byte(0) {}
         ByteArray(0) = Data
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        Dim I2CRetval As Integer = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), 1, _ft442Size)
+        Dim I2CRetval As Integer = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), 1, _sizeTransferred)
         If I2CRetval <> 0 Then Console.WriteLine("failed to write to universal coder")
     End Sub
 
@@ -139,7 +139,7 @@ Public Class SQXbox
         Array.Copy(Data, 0, _ByteArray, 1, Data.Length)
 
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        retval = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), CUShort(_ByteArray.Length), _ft442Size)
+        retval = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), CUShort(_ByteArray.Length), _sizeTransferred)
         If retval <> 0 Then Console.WriteLine("failed to write to universal coder")
         Return retval
     End Function
@@ -150,7 +150,7 @@ Public Class SQXbox
     ''' </summary>
     Public Function rdSingleByte() As Byte
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        If FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _ft442Size) <> 0 Then _ByteData = &HFF
+        If FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _sizeTransferred) <> 0 Then _ByteData = &HFF
         Return _ByteData
     End Function
 
