@@ -74,7 +74,7 @@ Public Class SQXbox
         Try
             handle = 0
             retval = FT_OpenByIndex(0, handle)
-            If retval = CType(FT_STATUS.FT_OK, Integer) Then
+            If retval = FT_STATUS.FT_OK Then
                 Console.WriteLine("Connected to QSFP-DD - Handle: " & handle)
 
                 ' The setter initialises the FT4222 as I2C master, so this must run before any
@@ -125,7 +125,7 @@ Public Class SQXbox
         ByteArray(0) = Data
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
         Dim I2CRetval As Integer = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), 1, _sizeTransferred)
-        If I2CRetval <> 0 Then Console.WriteLine("failed to write to universal coder")
+        If I2CRetval <> FT_STATUS.FT_OK Then Console.WriteLine("failed to write to universal coder")
     End Sub
 
     Public Function wrI2C(I2CWriteAddress As Short, offset As Byte, Data As Byte()) As Integer
@@ -140,7 +140,7 @@ Public Class SQXbox
 
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
         retval = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), CUShort(_ByteArray.Length), _sizeTransferred)
-        If retval <> 0 Then Console.WriteLine("failed to write to universal coder")
+        If retval <> FT_STATUS.FT_OK Then Console.WriteLine("failed to write to universal coder")
         Return retval
     End Function
 
@@ -150,7 +150,7 @@ Public Class SQXbox
     ''' </summary>
     Public Function rdSingleByte() As Byte
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        If FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _sizeTransferred) <> 0 Then _ByteData = &HFF
+        If FT4222_I2CMaster_Read(handle, _I2CAddress, _ByteData, 1, _sizeTransferred) <> FT_STATUS.FT_OK Then _ByteData = &HFF
         Return _ByteData
     End Function
 
