@@ -65,8 +65,6 @@ Public Class SQXbox
 
     Public Function connect() As Integer
         Dim retval As Integer
-        Dim writeData(0) As Byte
-        Dim readData(2) As Byte
 
         ' A nonzero handle means already connected, and 0 is returned without reopening.
         If handle <> 0 Then Return 0
@@ -124,7 +122,7 @@ Public Class SQXbox
         _ByteArray = New Byte(0) {}
         ByteArray(0) = Data
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        Dim I2CRetval As Integer = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), 1, _sizeTransferred)
+        Dim I2CRetval As Integer = FT4222_I2CMaster_Write(handle, _I2CAddress, _ByteArray(0), 1, _sizeTransferred)
         If I2CRetval <> FT_STATUS.FT_OK Then Console.WriteLine("failed to write to universal coder")
     End Sub
 
@@ -135,11 +133,11 @@ Public Class SQXbox
         ' The buffer is the offset followed by the data. Offset 3 with {&H1E} becomes {&H03,
         ' &H1E}, a 2-byte write.
         _ByteArray = New Byte(Data.Length) {}
-        _ByteArray(0) = CByte(offset)
+        _ByteArray(0) = offset
         Array.Copy(Data, 0, _ByteArray, 1, Data.Length)
 
         If I2CAddress = Nothing Then MsgBox("No I2C Address set")
-        retval = FT4222_I2CMaster_Write(handle, _I2CAddress, (_ByteArray)(0), CUShort(_ByteArray.Length), _sizeTransferred)
+        retval = FT4222_I2CMaster_Write(handle, _I2CAddress, _ByteArray(0), CUShort(_ByteArray.Length), _sizeTransferred)
         If retval <> FT_STATUS.FT_OK Then Console.WriteLine("failed to write to universal coder")
         Return retval
     End Function
@@ -173,7 +171,7 @@ Public Class SQXbox
         Get
             ' A set bit in register 0 of &H38 means the port is empty.
             Dim mask As Integer = &H2
-            Return Not ((Convert.ToInt32(rdI2C(&H38, CByte(0), 1), 16) And mask) / mask = 0)
+            Return Not ((Convert.ToInt32(rdI2C(&H38, 0, 1), 16) And mask) / mask = 0)
         End Get
 
     End Property
@@ -184,7 +182,7 @@ Public Class SQXbox
             ' An SFP-only board reports this port as empty without reading the register.
             If SFPOnlyBoard() Then Return True
 
-            Return Not ((Convert.ToInt32(rdI2C(&H38, CByte(0), 1), 16) And mask) / mask = 0)
+            Return Not ((Convert.ToInt32(rdI2C(&H38, 0, 1), 16) And mask) / mask = 0)
         End Get
 
     End Property
@@ -194,7 +192,7 @@ Public Class SQXbox
 
             If SFPOnlyBoard() Then Return True
 
-            Return Not ((Convert.ToInt32(rdI2C(&H38, CByte(0), 1), 16) And mask) / 2 = 0)
+            Return Not ((Convert.ToInt32(rdI2C(&H38, 0, 1), 16) And mask) / 2 = 0)
         End Get
 
     End Property
