@@ -192,7 +192,7 @@ Public Class SQXbox
 
             If SFPOnlyBoard() Then Return True
 
-            Return Not ((Convert.ToInt32(rdI2C(&H38, 0, 1), 16) And mask) / 2 = 0)
+            Return Not ((Convert.ToInt32(rdI2C(&H38, 0, 1), 16) And mask) / mask = 0)
         End Get
 
     End Property
