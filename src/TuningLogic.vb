@@ -46,13 +46,11 @@ Public Class TuningLogic
         Return currentChannelInt
     End Function
     Public Function GetPartNumber(ByRef codingBox As SQXBox, Optional offset As Integer = 0) As String
-        Dim partOffset As Integer = &H0
         Dim partLocation As Integer = 40 + offset
         Dim PartNumber As String = codingBox.rdI2C(&H50, partLocation, &H10)
         Return PartNumber
     End Function
     Public Function GetSerialNumber(ByRef codingBox As SQXBox, Optional offset As Integer = 0) As String
-        Dim partOffset As Integer = &H0
         Dim serialLocation As Integer = 68 + offset
         Dim serialNumber As String = codingBox.rdI2C(&H50, serialLocation, &H10)
         Return serialNumber
@@ -67,14 +65,13 @@ Public Class TuningLogic
             codingBox.wrI2C(&H51, &H7F, New Byte() {&H2})
         End If
         System.Threading.Thread.Sleep(500)
-        Dim intChannel As Integer = Convert.ToInt32(channelToSet)
         codingBox.wrI2C(location, channelSetLocation, {&H0})
         System.Threading.Thread.Sleep(500)
         If location = &H51 Then
             codingBox.wrI2C(&H51, &H7F, New Byte() {&H2})
         End If
         System.Threading.Thread.Sleep(500)
-        codingBox.wrI2C(location, channelSetLocation + &H1, {intChannel})
+        codingBox.wrI2C(location, channelSetLocation + &H1, {channelToSet})
     End Sub
 
     Private Function GetITUChannel(originalCurrentFrequency As Decimal) As String
@@ -84,7 +81,7 @@ Public Class TuningLogic
         Dim intPart As Integer = Math.Truncate(originalCurrentFrequency)
         Dim decimalPart As Integer = (originalCurrentFrequency - intPart) * 100
         Dim firstDigit As String = intPart.ToString.Chars(intPart.ToString.Length - 1)
-        Dim secondDigit As String = CStr(decimalPart.ToString).PadLeft(2, "0").Substring(0, 1)
+        Dim secondDigit As String = decimalPart.ToString.PadLeft(2, "0").Substring(0, 1)
         Dim isHighOrLow As Object = IIf((decimalPart Mod 10) <> 0, "H", "C")
         Dim ituString As String = isHighOrLow + firstDigit + secondDigit
         Return ituString
@@ -140,7 +137,7 @@ Public Class TuningLogic
 
             Dim newDictionary As New Dictionary(Of String, String)()
             newDictionary.Add("wavelength", currentWavelength.ToString)
-            newDictionary.Add("ituChannel", currentITUChannel.ToString)
+            newDictionary.Add("ituChannel", currentITUChannel)
             newDictionary.Add("frequency", FormatFrequency(currentFrequency.ToString))
             channelList.Add(currentRowIndex, newDictionary)
 
@@ -236,7 +233,7 @@ Public Class TuningLogic
         If currentFrequency.Length = 3 Then
             currentFrequency = currentFrequency + "."
         End If
-        Return currentFrequency.ToString.PadRight(6, "0")
+        Return currentFrequency.PadRight(6, "0")
     End Function
 
 #End Region
@@ -399,7 +396,7 @@ Public Class TuningLogic
         ' XFP and QSFP modules are paged through register 0x7F of 0x50 before reading. SFP modules
         ' take no page write here.
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7F", 16), New Byte() {page})
+            codingBox.wrI2C(&H50, &H7F, New Byte() {page})
         End If
         Dim returnList As List(Of Double) = New List(Of Double)
 
@@ -477,7 +474,7 @@ Public Class TuningLogic
 
     Public Function CalculateVoltage(ByRef codingBox As SQXBox, location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7F", 16), New Byte() {page})
+            codingBox.wrI2C(&H50, &H7F, New Byte() {page})
         End If
         Dim returnList As List(Of Double) = New List(Of Double)
         For Each element In offsets
@@ -513,12 +510,12 @@ Public Class TuningLogic
 
     Public Function CalculateCurrent(ByRef codingBox As SQXBox, location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7F", 16), New Byte() {page})
+            codingBox.wrI2C(&H50, &H7F, New Byte() {page})
         End If
 
         ' Page 0x11 also writes zero to register 0x7E.
         If page = &H11 Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7E", 16), New Byte() {&H0})
+            codingBox.wrI2C(&H50, &H7E, New Byte() {&H0})
         End If
 
         Dim returnList As List(Of Double) = New List(Of Double)
@@ -646,7 +643,7 @@ Public Class TuningLogic
     End Function
     Public Function CalculateTXValue(ByRef codingBox As SQXBox, location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7F", 16), New Byte() {page})
+            codingBox.wrI2C(&H50, &H7F, New Byte() {page})
         End If
 
         ' Slope 1 and offset 0 leave the raw reading unchanged.
@@ -717,7 +714,7 @@ Public Class TuningLogic
     End Function
     Public Function CalculateRXValue(ByRef codingBox As SQXBox, location As Byte, offsets() As Integer, Optional page As Byte = 0)
         If Not codingBox.XFPNotInserted Or Not codingBox.QSFPNotInserted Then
-            codingBox.wrI2C(&H50, Convert.ToInt32("7F", 16), New Byte() {page})
+            codingBox.wrI2C(&H50, &H7F, New Byte() {page})
         End If
 
         ' Polynomial coefficients with only A1 = 1, so the reading passes through unchanged before
