@@ -28,11 +28,11 @@ Public Class TuningLogic
         Dim highValue As String = codingBox.rdI2C(location, startByte, &H2)
 
         Dim highFrequencyValue As Integer = Convert.ToInt32(highValue, 16)
-        Dim lowFrequencyValue As String = codingBox.rdI2C(location, startByte + &H2, &H2)
-        Dim lowerFrequencyValue As Integer = Convert.ToInt32(lowFrequencyValue, 16)
+        Dim lowValue As String = codingBox.rdI2C(location, startByte + &H2, &H2)
+        Dim lowFrequencyValue As Integer = Convert.ToInt32(lowValue, 16)
         ' The first register holds whole THz and the second holds ten-thousandths. For example,
         ' 192 and 1200 give 192.12.
-        Return (highFrequencyValue + lowerFrequencyValue / 10000).ToString
+        Return (highFrequencyValue + lowFrequencyValue / 10000).ToString
 
     End Function
     Public Function ReadChannel(location As Byte, channelLocation As Integer, ByRef codingBox As SQXBox) As String
@@ -655,9 +655,9 @@ Public Class TuningLogic
             Dim txValue As Double = Convert.ToInt32(codingBox.rdI2C(location, element, &H2), 16)
             Dim txValueMultiplied As Double = txValue * m + b
             ' One count is 0.1 µW. Dividing by 1000 gives mW, so 10000 counts is 1 mW, or 0 dBm.
-            Dim txValueMultiplied2 As Double = txValueMultiplied * 0.1
-            Dim txValueMicrowatts As Double = txValueMultiplied2 / 1000
-            Dim txValueDBM As Double = 10 * Math.Log10(txValueMicrowatts)
+            Dim txValueMicrowatts As Double = txValueMultiplied * 0.1
+            Dim txValueMilliwatts As Double = txValueMicrowatts / 1000
+            Dim txValueDBM As Double = 10 * Math.Log10(txValueMilliwatts)
             ' A zero reading gives Log10(0) = negative infinity, which is reported as 99.99.
             If (Double.IsInfinity(txValueDBM)) Then
                 txValueDBM = 99.99
@@ -728,9 +728,9 @@ Public Class TuningLogic
         For Each element In offsets
             Dim rxValue As Double = Convert.ToInt32(codingBox.rdI2C(location, element, &H2), 16)
             Dim rxValueMultiplied As Double = A4 * rxValue ^ 4 + A3 * rxValue ^ 3 + A2 * rxValue ^ 2 + A1 * rxValue ^ 1 + A0
-            Dim rxValueMultiplied2 As Double = rxValueMultiplied * 0.1
-            Dim rxValueMicrowatts As Double = rxValueMultiplied2 / 1000
-            Dim rxValueDBM As Double = 10 * Math.Log10(rxValueMicrowatts)
+            Dim rxValueMicrowatts As Double = rxValueMultiplied * 0.1
+            Dim rxValueMilliwatts As Double = rxValueMicrowatts / 1000
+            Dim rxValueDBM As Double = 10 * Math.Log10(rxValueMilliwatts)
             ' A zero reading gives negative infinity, reported as 99.99.
             If (Double.IsInfinity(rxValueDBM)) Then
                 rxValueDBM = 99.99
